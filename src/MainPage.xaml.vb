@@ -18,6 +18,7 @@ Public NotInheritable Class MainPage
     Dim myBmp As New Media.Imaging.BitmapImage
     Dim myFile As StorageFile
     Dim FileName As String
+    Dim StartPoint As Windows.Foundation.Point
 
     Public Sub New()
         Me.InitializeComponent()
@@ -25,13 +26,16 @@ Public NotInheritable Class MainPage
 
     Private Sub ContentPanel_ManipulationDelta(sender As Object, e As ManipulationDeltaRoutedEventArgs)
         ' Cumulative translation makes the size the total drag from the start point.
-        Rectangle1.Width = e.Cumulative.Translation.X
-        Rectangle1.Height = e.Cumulative.Translation.Y
+        ' A drag up or to the left moves the corner there, as a size may not be negative.
+        Rectangle1.Margin = New Thickness(StartPoint.X + Math.Min(0.0, e.Cumulative.Translation.X), StartPoint.Y + Math.Min(0.0, e.Cumulative.Translation.Y), 0, 0)
+        Rectangle1.Width = Math.Abs(e.Cumulative.Translation.X)
+        Rectangle1.Height = Math.Abs(e.Cumulative.Translation.Y)
     End Sub
 
     Private Sub ContentPanel_ManipulationStarted(sender As Object, e As ManipulationStartedRoutedEventArgs)
         ' Image1 and Rectangle1 share the column's top-left corner and Image1 is unstretched, so
         ' this margin doubles as the offset within the picture used by the crop.
+        StartPoint = e.Position
         Rectangle1.Margin = New Thickness(e.Position.X, e.Position.Y, 0, 0)
         Rectangle1.Width = 0.0
         Rectangle1.Height = 0.0
@@ -58,17 +62,21 @@ Public NotInheritable Class MainPage
 
         If (myFile IsNot Nothing) Then
             FileName = myFile.Path
-            myBmp.SetSource(Await myFile.OpenReadAsync())
+            Using stream = Await myFile.OpenReadAsync()
+                myBmp.SetSource(stream)
+            End Using
             Image1.Source = myBmp
         End If
     End Sub
 
     Private Async Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click
-        If myFile Is Nothing Then Return
+        If myFile Is Nothing OrElse Double.IsNaN(Rectangle1.Width) Then Return
         Dim wb As New Windows.UI.Xaml.Media.Imaging.WriteableBitmap(CInt(Rectangle1.Width), CInt(Rectangle1.Height))
         ' The file is read again because Crop needs a WriteableBitmap, not the displayed
         ' BitmapImage.
-        wb.SetSource(Await myFile.OpenReadAsync())
+        Using stream = Await myFile.OpenReadAsync()
+            wb.SetSource(stream)
+        End Using
 
         Dim cropbmp As WriteableBitmap = wb.Crop(CInt(Rectangle1.Margin.Left), CInt(Rectangle1.Margin.Top), CInt(Rectangle1.Width), CInt(Rectangle1.Height))
         resultImage.Source = cropbmp
