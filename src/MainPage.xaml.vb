@@ -17,7 +17,6 @@ Public NotInheritable Class MainPage
     Inherits Page
     Dim myBmp As New Media.Imaging.BitmapImage
     Dim myFile As StorageFile
-    Dim FileName As String
     Dim StartPoint As Windows.Foundation.Point
 
     Public Sub New()
@@ -61,7 +60,6 @@ Public NotInheritable Class MainPage
         myFile = Await Opicker.PickSingleFileAsync()
 
         If (myFile IsNot Nothing) Then
-            FileName = myFile.Path
             Using stream = Await myFile.OpenReadAsync()
                 myBmp.SetSource(stream)
             End Using
